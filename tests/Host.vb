@@ -33,7 +33,7 @@ Public Class Host
         settings("MaterialsLocation") = location
     End Sub
 
-    Public ReadOnly Property Tabs As RibbonTabs
+    Public ReadOnly Property Tabs As UIElements(Of RibbonTab)
         Get
             Return App.UserInterfaceManager.Ribbons("Assembly").RibbonTabs
         End Get

@@ -35,17 +35,22 @@ End Class
 ' Base of the ribbon's parts: Delete takes the element out of the collection that holds it.
 Public Class UIElement
     Friend Parent As System.Collections.IList
+    Public Property DisplayName As String
+    Public Property InternalName As String
     Public Sub Delete()
         Parent.Remove(Me)
     End Sub
 End Class
 
-Public Class UIElements(Of T As UIElement)
+Public Class UIElements(Of T As {UIElement, New})
     Inherits List(Of T)
     Protected Function Hold(item As T) As T
         item.Parent = Me
         Add(item)
         Return item
+    End Function
+    Public Overloads Function Add(DisplayName As String, InternalName As String, ClientId As String) As T
+        Return Hold(New T With {.DisplayName = DisplayName, .InternalName = InternalName})
     End Function
 End Class
 
@@ -70,34 +75,16 @@ Public Class UserInterfaceEvents
 End Class
 
 Public Class Ribbon
-    Public ReadOnly Property RibbonTabs As New RibbonTabs
-End Class
-
-Public Class RibbonTabs
-    Inherits UIElements(Of RibbonTab)
-    Public Overloads Function Add(DisplayName As String, InternalName As String, ClientId As String) As RibbonTab
-        Return Hold(New RibbonTab With {.DisplayName = DisplayName, .InternalName = InternalName})
-    End Function
+    Public ReadOnly Property RibbonTabs As New UIElements(Of RibbonTab)
 End Class
 
 Public Class RibbonTab
     Inherits UIElement
-    Public Property DisplayName As String
-    Public Property InternalName As String
-    Public ReadOnly Property RibbonPanels As New RibbonPanels
-End Class
-
-Public Class RibbonPanels
-    Inherits UIElements(Of RibbonPanel)
-    Public Overloads Function Add(DisplayName As String, InternalName As String, ClientId As String) As RibbonPanel
-        Return Hold(New RibbonPanel With {.DisplayName = DisplayName, .InternalName = InternalName})
-    End Function
+    Public ReadOnly Property RibbonPanels As New UIElements(Of RibbonPanel)
 End Class
 
 Public Class RibbonPanel
     Inherits UIElement
-    Public Property DisplayName As String
-    Public Property InternalName As String
     Public ReadOnly Property CommandControls As New CommandControls
 End Class
 
@@ -125,15 +112,12 @@ Public Class ControlDefinitions
     Inherits UIElements(Of ButtonDefinition)
     Public Function AddButtonDefinition(DisplayName As String, InternalName As String, Classification As CommandTypesEnum, ClientId As String,
                                         Optional DescriptionText As String = "", Optional ToolTipText As String = "") As ButtonDefinition
-        If Exists(Function(d) d.InternalName = InternalName) Then Throw New ArgumentException("A definition named " & InternalName & " exists already")
-        Return Hold(New ButtonDefinition With {.DisplayName = DisplayName, .InternalName = InternalName})
+        Return Add(DisplayName, InternalName, ClientId)
     End Function
 End Class
 
 Public Class ButtonDefinition
     Inherits UIElement
-    Public Property DisplayName As String
-    Public Property InternalName As String
     Public Event OnExecute(Context As NameValueMap)
 
     ' Host side: the user clicks the button.
