@@ -21,17 +21,15 @@ Public Class Host
         App.AssetLibraries(0).MaterialAssets.Add(New MaterialAsset With {.DisplayName = "Copper"})
         App.Documents.Open(Path.Combine(Folder, files(0).Split("|"c)(0))).Activate()
         Server.Activate(New ApplicationAddInSite(App), True)
-        SetMaterialsLocation(Folder)
+        Settings("MaterialsLocation") = Folder
     End Sub
 
     Public Sub Write(name As String, ParamArray lines As String())
         IO.File.WriteAllLines(Path.Combine(Folder, name), lines)
     End Sub
 
-    Public Shared Sub SetMaterialsLocation(location As String)
-        Dim settings As Configuration.ApplicationSettingsBase = GetType(MaterialSettings).Assembly.GetType("SheetCalculator.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        settings("MaterialsLocation") = location
-    End Sub
+    ' My.Settings of the add-in, which is Friend to it
+    Public Shared ReadOnly Settings As Configuration.ApplicationSettingsBase = GetType(MaterialSettings).Assembly.GetType("SheetCalculator.My.MySettings").GetProperty("Default").GetValue(Nothing)
 
     Public ReadOnly Property Tabs As UIElements(Of RibbonTab)
         Get

@@ -29,8 +29,8 @@ Public Class MaterialManagerTests
         IO.File.WriteAllLines(Path.Combine(other, "Galvarix Materials.txt"), {"Copper|1|1000x500"})
         host.Click("Manage Materials", Press("..."), ChooseFolder(other), Manager(Sub(f, list) items = list.Items.Cast(Of String).ToArray))
         Assert.Equal({"Copper|1|1000x500"}, items)
-        Dim settings = GetType(SheetCalculator.MaterialSettings).Assembly.GetType("SheetCalculator.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        Assert.Equal(other, settings.MaterialsLocation)
+        Settings.Reload()
+        Assert.Equal(other, Settings("MaterialsLocation"))
     End Sub
 
     <Fact>
