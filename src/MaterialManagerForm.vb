@@ -26,7 +26,7 @@ Public Class MaterialManagerForm
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show("Error - " & ex.Message, "Galvarix Material Calculator", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -37,6 +37,6 @@ Public Class RibbonTests
         Assert.Equal({"Calculate_Material", False}, {prop.DisplayName, prop.Value})
 
         host.App.Documents.Open(Path.Combine(host.Folder, "part.ipt")).Activate()
-        Assert.Equal("Error - Specified cast is not valid.", host.Click("Create iProperty", Press("OK")).Single)
+        Assert.Equal("This action can only be performed in an assembly document", host.Click("Create iProperty", Press("OK")).Single)
     End Sub
 End Class

@@ -98,10 +98,9 @@ Partial Public Class StandardAddInServer
 
     Private Sub CreateIprop() Handles createIPropertyButton.OnExecute
         Try
-            topLevelAssyDoc = invApp.ActiveDocument
-
             'We only want to perform this action on assembly documents
-            If topLevelAssyDoc.DocumentType = DocumentTypeEnum.kAssemblyDocumentObject Then
+            If invApp.ActiveDocument.DocumentType = DocumentTypeEnum.kAssemblyDocumentObject Then
+                topLevelAssyDoc = invApp.ActiveDocument
                 'Check if the iproperty already exists
                 Dim exists As Boolean = False
                 ' Only existence is checked here, so an existing value is never overwritten.
@@ -123,9 +122,8 @@ Partial Public Class StandardAddInServer
                 MessageBox.Show("This action can only be performed in an assembly document", "Galvarix Material Calculator", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
         Catch ex As Exception
-            ' Any error whose message contains "object" is suppressed. This includes the
-            ' null-reference error raised when no document is open.
-            If Not ex.Message.ToUpper.Contains("OBJECT") Then
+            ' Only the null-reference error raised when no document is open is suppressed.
+            If Not TypeOf ex Is NullReferenceException Then
                 MessageBox.Show("Error - " & ex.Message, "Galvarix Material Calculator", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         End Try
@@ -236,9 +234,8 @@ Partial Public Class StandardAddInServer
                 MessageBox.Show(message, "Galvarix Material Calculator", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
-            ' Any error whose message contains "object" is suppressed. This includes the
-            ' null-reference error raised when no document is open.
-            If Not ex.Message.ToUpper.Contains("OBJECT") Then
+            ' Only the null-reference error raised when no document is open is suppressed.
+            If Not TypeOf ex Is NullReferenceException Then
                 MessageBox.Show("Error - " & ex.Message, "Galvarix Material Calculator", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         End Try
