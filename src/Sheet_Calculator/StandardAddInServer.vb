@@ -328,9 +328,7 @@ Partial Public Class StandardAddInServer
         End If
 
         If ss = 0 Then
-            Dim sizes As New List(Of Double)
-            sizes.AddRange({x, y, z})
-            Dim countOfMax As Object = sizes.Where(Function(size) size = maxSize).Count
+            Dim countOfMax As Integer = dimensions.Where(Function(size) size = maxSize).Count
             ' Equal dimensions are compared exactly. For 2 x 10 x 10 the width is 10. For 2 x 2 x
             ' 10, or a cube, the width equals the thickness.
             If countOfMax = 2 Then
@@ -553,12 +551,9 @@ Partial Public Class StandardAddInServer
             End If
         Next
 
-        'sort
-        Dim sortedSheets = sheets.OrderByDescending(Function(x) x(1)).ThenBy(Function(y) y(2)).ToList
-
         ' Pieces are sorted longest first and then narrowest first within the same length.
         ' GetOutput depends on index 0 being the longest.
-        Return sortedSheets
+        Return sheets.OrderByDescending(Function(x) x(1)).ThenBy(Function(y) y(2)).ToList
     End Function
 
     Private Sub MaterialManager() Handles manageMaterialsButton.OnExecute
